@@ -1,6 +1,6 @@
 Imports Microsoft.Win32
 Imports System.Management
-Imports WMPCL
+Imports W10MPCL
 
 Module Module_ServiceOperation
 

@@ -14,12 +14,12 @@ Module Module_ServiceTrigger
     ''' <summary>
     ''' 开机自启动触发器配置值，格式： [startType]|[actionType]|[triggerSubtype]|[dataItems]
     ''' </summary>
-    Private Const NetworkOnTrigger As String = "2|1|4f27f2de-14e2-430b-a549-7cd48cbc8245|"
+    Friend Const NetworkOnTrigger As String = "2|1|4f27f2de-14e2-430b-a549-7cd48cbc8245|"
 
     ''' <summary>
     ''' Backups sit under HKCU, so each Windows user keeps separate trigger copies.
     ''' </summary>
-    Private ReadOnly Property TriggerBackupKey As String
+    Friend ReadOnly Property TriggerBackupKey As String
         Get
             Return Module_BackupServices.configKeyName + "_trigger_backup_key"
         End Get
@@ -261,7 +261,7 @@ Module Module_ServiceTrigger
     Public Function GetTriggerBackup(serviceName As String) As List(Of String)
         ' The lowercased name makes backup lookups case-insensitive. SaveTriggerBackup writes with
         ' the same key.
-        Return WMPCL.OperateRegistry.REG_Multi_SZ_GetValue(Microsoft.Win32.Registry.CurrentUser, TriggerBackupKey, serviceName.ToLower, Nothing)
+        Return W10MPCL.OperateRegistry.REG_Multi_SZ_GetValue(Microsoft.Win32.Registry.CurrentUser, TriggerBackupKey, serviceName.ToLower, Nothing)
     End Function
 
     Public Function SaveTriggerBackup(serviceName As String) As Boolean
@@ -281,7 +281,7 @@ Module Module_ServiceTrigger
             Return True
         End If
 
-        WMPCL.OperateRegistry.REG_Multi_SZ_SetValue(Microsoft.Win32.Registry.CurrentUser, TriggerBackupKey, serviceName.ToLower, triggers)
+        W10MPCL.OperateRegistry.REG_Multi_SZ_SetValue(Microsoft.Win32.Registry.CurrentUser, TriggerBackupKey, serviceName.ToLower, triggers)
         Return True
     End Function
 

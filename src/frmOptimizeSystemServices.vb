@@ -66,8 +66,8 @@ Public Class frmOptimizeSystemServices
         FormSetting.SetFormAllControlsFontSize(Me)
 
         Dim size As Integer = 16
-        serviceEnabledIcon = MyClsIcon.GetSystemImageresDLLImageByDPI(227, size)
-        serviceDisabledIcon = MyClsIcon.GetSystemImageresDLLImageByDPI(207, size)
+        Module_ServiceOperation.serviceEnabledIcon = MyClsIcon.GetSystemImageresDLLImageByDPI(227, size)
+        Module_ServiceOperation.serviceDisabledIcon = MyClsIcon.GetSystemImageresDLLImageByDPI(207, size)
 
         FormSetting.SetAdvTreeColumnWidth(atOptimizeService)
         FormSetting.SetAdvTreeNodeSpacing(atOptimizeService)
@@ -103,9 +103,9 @@ Public Class frmOptimizeSystemServices
             End If
 
             If e.Cell.Parent.CheckState = CheckState.Checked Then
-                e.Cell.Parent.Image = serviceDisabledIcon
+                e.Cell.Parent.Image = Module_ServiceOperation.serviceDisabledIcon
             Else
-                e.Cell.Parent.Image = serviceEnabledIcon
+                e.Cell.Parent.Image = Module_ServiceOperation.serviceEnabledIcon
             End If
 
             ' Apply stays enabled only while at least one service differs from its loaded state.
@@ -131,15 +131,15 @@ Public Class frmOptimizeSystemServices
         Next
         If numOfCheckedNode = ParentNode.Nodes.Count Then
             ParentNode.CheckState = CheckState.Checked
-            ParentNode.Image = serviceDisabledIcon
+            ParentNode.Image = Module_ServiceOperation.serviceDisabledIcon
             SetAdvTree.SetNodeAsCriticalElementStyle(ParentNode)
         ElseIf numOfCheckedNode < ParentNode.Nodes.Count AndAlso numOfCheckedNode > 0 Then
             ParentNode.CheckState = CheckState.Indeterminate
-            ParentNode.Image = serviceEnabledIcon
+            ParentNode.Image = Module_ServiceOperation.serviceEnabledIcon
             SetAdvTree.SetNodeAsNormalElementStyle(ParentNode)
         ElseIf numOfCheckedNode = 0 Then
             ParentNode.CheckState = CheckState.Unchecked
-            ParentNode.Image = serviceEnabledIcon
+            ParentNode.Image = Module_ServiceOperation.serviceEnabledIcon
             SetAdvTree.SetNodeAsNormalElementStyle(ParentNode)
         End If
         initFinished = True

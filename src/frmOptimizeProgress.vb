@@ -1,8 +1,8 @@
 Imports Microsoft.Win32
-Imports WMPCL
+Imports W10MPCL
 
-Public Class frmOptimizing
-    Public Shared o_frmOptimizeSystemServices As frmOptimizeServices
+Public Class frmOptimizeProgress
+    Public Shared o_frmOptimizeSystemServices As frmOptimizeSystemServices
 
     Private o_ServiceManager As ServiceManager = New ServiceManager
     Private Const Tcpip6ParametersKey As String = "SYSTEM\CurrentControlSet\Services\Tcpip6\Parameters"
@@ -18,8 +18,8 @@ Public Class frmOptimizing
     End Sub
 
     Private Sub MultiLanguage()
-        If WMPCL.MultiLanguage.CurrentLanguage = WMPCL.MultiLanguage.LanguageType.Chinese.ToString Then Exit Sub
-        WMPCL.MultiLanguage.ComponentUpdateLangText(PanelEx1, 545)
+        If W10MPCL.MultiLanguage.CurrentLanguage = W10MPCL.MultiLanguage.LanguageType.zh.ToString Then Exit Sub
+        W10MPCL.MultiLanguage.ComponentUpdateLangText(PanelEx1, 545)
     End Sub
 
     Private Sub SetControlProperty()

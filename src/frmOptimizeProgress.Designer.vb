@@ -1,5 +1,5 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
-Partial Class frmOptimizing
+Partial Class frmOptimizeProgress
     Inherits System.Windows.Forms.Form
 
     'Form 重写 Dispose，以清理组件列表。
@@ -89,7 +89,7 @@ Partial Class frmOptimizing
         Me.PanelEx1.TabIndex = 3
         Me.PanelEx1.Text = "  优化服务中..."
         '
-        'frmOptimizing
+        'frmOptimizeProgress
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(96.0!, 96.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Dpi
@@ -100,7 +100,7 @@ Partial Class frmOptimizing
         Me.ForeColor = System.Drawing.SystemColors.WindowText
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.Margin = New System.Windows.Forms.Padding(3, 5, 3, 5)
-        Me.Name = "frmOptimizing"
+        Me.Name = "frmOptimizeProgress"
         Me.ShowInTaskbar = False
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Panel1.ResumeLayout(False)
