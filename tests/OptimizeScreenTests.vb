@@ -3,7 +3,6 @@ Imports System.Globalization
 ''' <summary>The optimize screen and its progress dialog on the seeded service database.</summary>
 Public Class OptimizeScreenTests
     Inherits ServiceDatabaseTest
-    Implements IDisposable
 
     Private Const Tcpip6Parameters As String = "Tcpip6\Parameters"
     Private screen As frmOptimizeSystemServices
@@ -13,8 +12,9 @@ Public Class OptimizeScreenTests
         screen.Show()
     End Sub
 
-    Public Sub Dispose() Implements IDisposable.Dispose
+    Public Overrides Sub Dispose()
         screen?.Dispose()
+        MyBase.Dispose()
     End Sub
 
     Private Function Group(title As String) As Node

@@ -5,13 +5,17 @@ Imports System.IO
 
 ''' <summary>
 ''' Gives each test a fresh copy of the seed service database, no settings or trigger backups, and
-''' an English user interface. The test command points HOME at a folder of the tests' own.
+''' an English user interface. The test command points HOME at a folder of the tests' own. A test
+''' whose windows are still open after a minute has them closed, so that it fails instead of hanging.
 ''' </summary>
 Public MustInherit Class ServiceDatabaseTest
+    Implements IDisposable
 
     Protected Const ServicesKey As String = "SYSTEM\CurrentControlSet\Services\"
     Private Shared ReadOnly database As String = Path.Combine(Path.GetTempPath(), "servicemanager-tests-" & Process.GetCurrentProcess().Id)
     Private Shared ReadOnly seed As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "stubs", "registry")
+
+    Private ReadOnly watchdog As New Threading.Timer(Sub(state) CloseOpenForms(), Nothing, 60000, Threading.Timeout.Infinite)
 
     Protected Sub New()
         Environment.SetEnvironmentVariable("MONO_REGISTRY_PATH", database)
@@ -22,6 +26,10 @@ Public MustInherit Class ServiceDatabaseTest
         Threading.Thread.CurrentThread.CurrentUICulture = CultureInfo.InvariantCulture
         blnStartOpenOptimizeService = False
         blnStartDeleteInvalidItems = False
+    End Sub
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        watchdog.Dispose()
     End Sub
 
     Protected Shared Function ServiceValue(serviceName As String, valueName As String) As Object
@@ -36,22 +44,26 @@ Public MustInherit Class ServiceDatabaseTest
         End Using
     End Sub
 
-    ''' <summary>Runs the program's Main; on each idle moment the next step runs, until it returns True.</summary>
+    ''' <summary>Runs the program's Main; every 50 ms the next step runs, until it returns True.
+    ''' A step that opens a modal window posts its click, so that the steps go on inside it.</summary>
     Protected Shared Sub RunMain(args As String(), ParamArray steps As Func(Of Boolean)())
         Dim pending = steps.ToList()
-        Dim onIdle As EventHandler = Sub(sender, e)
-                                         If pending.Count = 0 Then Return
-                                         Dim current = pending(0)
-                                         pending.RemoveAt(0)
-                                         If Not current() Then pending.Insert(0, current)
-                                     End Sub
-        AddHandler Application.Idle, onIdle
-        Try
+        Using timer As New Timer With {.Interval = 50, .Enabled = True}
+            AddHandler timer.Tick, Sub()
+                                       If pending.Count = 0 Then Return
+                                       Dim current = pending(0)
+                                       pending.RemoveAt(0)
+                                       If Not current() Then pending.Insert(0, current)
+                                   End Sub
             Module_Main.Main(args)
-        Finally
-            RemoveHandler Application.Idle, onIdle
-        End Try
+        End Using
         Assert.Empty(pending)
+    End Sub
+
+    Private Shared Sub CloseOpenForms()
+        For Each form In Application.OpenForms.Cast(Of Form).ToList()
+            form.BeginInvoke(New Action(AddressOf form.Close))
+        Next
     End Sub
 
     Protected Shared Function OpenForm(Of T As Form)() As T

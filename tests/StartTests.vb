@@ -7,8 +7,9 @@ Public Class StartTests
         Dim groups As New List(Of String)
         RunMain({},
                 Function()
-                    Assert.Equal(appTitle, OpenForm(Of frmMain)().Text)
-                    OpenForm(Of frmMain)().btnOptimizeServices.PerformClick()
+                    Dim main = OpenForm(Of frmMain)()
+                    Assert.Equal(appTitle, main.Text)
+                    main.BeginInvoke(New Action(AddressOf main.btnOptimizeServices.PerformClick))
                     Return True
                 End Function,
                 CloseOptimizeScreen(groups),
