@@ -107,20 +107,21 @@ Module Module_ServiceOperation
 
     Private Function LaunchSCCommand(Arguments As String) As Boolean
         Try
-            Dim process As Process = New Process()
-            With process
-                ' UseShellExecute must be False for output redirection and a hidden window.
-                .StartInfo.UseShellExecute = False
-                .StartInfo.RedirectStandardOutput = True
-                .StartInfo.CreateNoWindow = True
-                .StartInfo.FileName = scFile
-                .StartInfo.Arguments = Arguments
-            End With
-            process.Start()
-            process.WaitForExit()
-            ' Only exit code 0 counts as success; a failure to start is caught and also gives
-            ' False.
-            Return process.ExitCode = 0
+            Using process As Process = New Process()
+                With process
+                    ' UseShellExecute must be False for output redirection and a hidden window.
+                    .StartInfo.UseShellExecute = False
+                    .StartInfo.RedirectStandardOutput = True
+                    .StartInfo.CreateNoWindow = True
+                    .StartInfo.FileName = scFile
+                    .StartInfo.Arguments = Arguments
+                End With
+                process.Start()
+                process.WaitForExit()
+                ' Only exit code 0 counts as success; a failure to start is caught and also gives
+                ' False.
+                Return process.ExitCode = 0
+            End Using
         Catch ex As Exception
         End Try
 

@@ -47,30 +47,32 @@ Module Module_other
     End Structure
     Public Function GetTrigger(ServiceName As String) As Boolean
         Try
-            Dim myprocess As New Process
-            myprocess.StartInfo.UseShellExecute = False
-            myprocess.StartInfo.RedirectStandardOutput = True
-            myprocess.StartInfo.CreateNoWindow = True
-            myprocess.StartInfo.FileName = scFile
+            Using myprocess As New Process
+                myprocess.StartInfo.UseShellExecute = False
+                myprocess.StartInfo.RedirectStandardOutput = True
+                myprocess.StartInfo.CreateNoWindow = True
+                myprocess.StartInfo.FileName = scFile
 
-            ' The name is wrapped in quotes so a service name containing spaces reaches sc.exe as
-            ' a single argument.
-            myprocess.StartInfo.Arguments = "qtriggerinfo """ & ServiceName & """"
-            myprocess.Start()
-            Dim myStreamReader As System.IO.StreamReader = myprocess.StandardOutput
+                ' The name is wrapped in quotes so a service name containing spaces reaches sc.exe as
+                ' a single argument.
+                myprocess.StartInfo.Arguments = "qtriggerinfo """ & ServiceName & """"
+                myprocess.Start()
+                Using myStreamReader As System.IO.StreamReader = myprocess.StandardOutput
 
-            If Not myStreamReader Is Nothing Then
-                Do While Not myStreamReader.EndOfStream
-                    ' Any output line containing "START SERVICE" counts as a start trigger, so the
-                    ' first match decides the result.
-                    If myStreamReader.ReadLine().Contains("START SERVICE") Then
-                        Return True
+                    If Not myStreamReader Is Nothing Then
+                        Do While Not myStreamReader.EndOfStream
+                            ' Any output line containing "START SERVICE" counts as a start trigger, so the
+                            ' first match decides the result.
+                            If myStreamReader.ReadLine().Contains("START SERVICE") Then
+                                Return True
+                            End If
+                        Loop
+                        myStreamReader.Close()
                     End If
-                Loop
-                myStreamReader.Close()
-            End If
+                End Using
 
-            myprocess.Close()
+                myprocess.Close()
+            End Using
         Catch ex As Exception
 
         End Try
