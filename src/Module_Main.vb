@@ -4,7 +4,7 @@ Module Module_Main
     Public appTitle As String = My.Application.Info.Title
     Public blnStartOpenOptimizeService As Boolean
     Public blnStartDeleteInvalidItems As Boolean
-    Public blnStartArg As String = ""
+    Public strStartArg As String = ""
     Sub Main(comArg() As String)
         ' Only a single argument is read. With none or several, every switch keeps its default.
         If comArg.Length = 1 Then
@@ -15,7 +15,7 @@ Module Module_Main
                     blnStartDeleteInvalidItems = True
                 Case Else
                     ' Drops the first character, the switch prefix, so "/abc" is kept as "abc".
-                    blnStartArg = comArg(0).Remove(0, 1)
+                    strStartArg = comArg(0).Remove(0, 1)
             End Select
         End If
         If blnStartDeleteInvalidItems Then

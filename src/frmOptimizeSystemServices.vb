@@ -5,9 +5,9 @@ Public Class frmOptimizeSystemServices
 
     Dim initFinished As Boolean
     Dim o_ServiceManager As New ServiceManager
-    Dim str1 As String = "是否真的要復原此頁面的所有設定為出廠預設值?" & vbCrLf & "設定可能需要重新啟動當機才會生效。"
+    Dim restorePrompt As String = "是否真的要復原此頁面的所有設定為出廠預設值?" & vbCrLf & "設定可能需要重新啟動當機才會生效。"
 
-    Private Sub frmOptimize_Load(sender As Object, e As EventArgs) Handles Me.Load
+    Private Sub frmOptimizeSystemServices_Load(sender As Object, e As EventArgs) Handles Me.Load
 
         ' DoEvents lets the initializing window paint before the slow load starts.
         Dim frmInit As New frmInitializing
@@ -55,8 +55,8 @@ Public Class frmOptimizeSystemServices
             W10MPCL.MultiLanguage.ComponentUpdateLangText(btnXRestore, 495)
             W10MPCL.MultiLanguage.ComponentUpdateLangText(btnXApply, 471)
             W10MPCL.MultiLanguage.ComponentUpdateLangText(btnXCancel, 54)
-            ' str1 is replaced before any use, so the restore prompt follows the language.
-            W10MPCL.MultiLanguage.StringUpdateLangText(str1, 544)
+            ' The restore prompt is replaced before any use, so it follows the language.
+            W10MPCL.MultiLanguage.StringUpdateLangText(restorePrompt, 544)
         Else
             '正體中文，不處理。
         End If
@@ -197,7 +197,7 @@ Public Class frmOptimizeSystemServices
     End Sub
 
     Private Sub btnXRestore_Click(sender As Object, e As EventArgs) Handles btnXRestore.Click
-        If MessageBox.Show(str1, appTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
+        If MessageBox.Show(restorePrompt, appTitle, MessageBoxButtons.YesNo, MessageBoxIcon.Question) = System.Windows.Forms.DialogResult.Yes Then
 
             For Each nd As Node In atOptimizeService.Nodes
                 ' Only groups are unchecked here. Their services change through the AfterCheck
