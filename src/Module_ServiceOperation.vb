@@ -60,8 +60,7 @@ Module Module_ServiceOperation
         ' Null or empty names return False before any registry path is built.
         If String.IsNullOrEmpty(serviceName) Then Return False
         ' A service counts as triggered only when TriggerInfo has at least one subkey.
-        Dim triggers = OperateRegistry.REG_GetSubKeyNames(Registry.LocalMachine, "SYSTEM\CurrentControlSet\Services\" & serviceName & "\TriggerInfo").Count
-        Return triggers > 0
+        Return OperateRegistry.REG_GetSubKeyNames(Registry.LocalMachine, "SYSTEM\CurrentControlSet\Services\" & serviceName & "\TriggerInfo").Count > 0
     End Function
 
     Public Function GetTrigger(ByVal ServiceName As String) As Boolean
@@ -186,7 +185,7 @@ Module Module_ServiceOperation
         End Select
     End Function
 
-    Public Property HiddenColunmNames() As List(Of String)
+    Public Property HiddenColumnNames() As List(Of String)
         Get
             Dim defaultList As List(Of String) = New List(Of String)(New String() {"服务描述", "描述", "Desc"})
             ' The defaults apply only while the value is absent; a stored list, even an empty one,

@@ -84,12 +84,12 @@ Module Module_other
                                    ServiceMethod As ServiceMethod,
                                    Optional StartModeOtherLanguages As String = "", Optional StartModeEnglish As String = "") As String
         Try
-            Dim _wlRtn As Integer = -1
+            Dim returnValue As Integer = -1
             ' The name is escaped because it is placed inside a double-quoted WQL string literal.
             Dim query As New ManagementObjectSearcher("SELECT * FROM " & WMIClass & " WHERE Name=""" & EscapeWql(ServiceName) & """")
             Dim objs As ManagementObjectCollection = query.Get()
 
-            ' With no matching service the loop never runs, _wlRtn stays -1 and the result is
+            ' With no matching service the loop never runs, returnValue stays -1 and the result is
             ' "Unknown Failure".
             For Each service As ManagementObject In objs
                 ' An empty string also equals Nothing here, so "" as the caption selects the WMI
@@ -97,7 +97,7 @@ Module Module_other
                 If StartModeOtherLanguages = Nothing Then
                     ' The enum member names are passed as the WMI method names, so renaming a
                     ' member changes which method is called.
-                    _wlRtn = CType(service.InvokeMethod(ServiceMethod.ToString(), Nothing).ToString(), Integer)
+                    returnValue = CType(service.InvokeMethod(ServiceMethod.ToString(), Nothing).ToString(), Integer)
                 Else
                     ' Captions are mapped to sc.exe start= values: "Automatic (Delayed Start)"
                     ' becomes delayed-auto and "Manual" becomes demand. Any other caption passes
@@ -114,7 +114,7 @@ Module Module_other
                     Return Nothing
                 End If
             Next
-            Return GetMethodResult(_wlRtn)
+            Return GetMethodResult(returnValue)
         Catch ex As Exception
 
         End Try
@@ -256,9 +256,9 @@ Module Module_other
                 Return ""
         End Select
     End Function
-    Public Property HiddenColunmNames As List(Of String)
+    Public Property HiddenColumnNames As List(Of String)
         Get
-            Dim _returnlist As New List(Of String) From {
+            Dim defaultList As New List(Of String) From {
                 "Name",
                 "StartMode",
                 "State"
@@ -268,7 +268,7 @@ Module Module_other
             If REG_ValueNameExist(Registry.CurrentUser, Module_BackupServices.configKeyName, "HiddenColunms") Then
                 Return REG_Multi_SZ_GetValue(Registry.CurrentUser, Module_BackupServices.configKeyName, "HiddenColunms", Nothing)
             Else
-                Return REG_Multi_SZ_GetValue(Registry.CurrentUser, Module_BackupServices.configKeyName, "HiddenColunms", _returnlist)
+                Return REG_Multi_SZ_GetValue(Registry.CurrentUser, Module_BackupServices.configKeyName, "HiddenColunms", defaultList)
             End If
         End Get
         Set(value As List(Of String))

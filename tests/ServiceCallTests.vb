@@ -117,16 +117,16 @@ Public Class ServiceCallTests
 
     <Fact>
     Public Sub HiddenColumnNamesHaveDefaultsUntilAListIsStoredEvenAnEmptyOne()
-        Assert.Equal({"服务描述", "描述", "Desc"}, Module_ServiceOperation.HiddenColunmNames)
-        Assert.Equal({"Name", "StartMode", "State"}, Module_other.HiddenColunmNames)
-        Module_ServiceOperation.HiddenColunmNames = New List(Of String) From {"State"}
-        Module_other.HiddenColunmNames = New List(Of String)
-        Assert.Equal({"State"}, Module_ServiceOperation.HiddenColunmNames)
-        Assert.Empty(Module_other.HiddenColunmNames)
-        Module_ServiceOperation.HiddenColunmNames = New List(Of String)
-        Module_other.HiddenColunmNames = New List(Of String) From {"Name"}
-        Assert.Empty(Module_ServiceOperation.HiddenColunmNames)
-        Assert.Equal({"Name"}, Module_other.HiddenColunmNames)
+        Assert.Equal({"服务描述", "描述", "Desc"}, Module_ServiceOperation.HiddenColumnNames)
+        Assert.Equal({"Name", "StartMode", "State"}, Module_other.HiddenColumnNames)
+        Module_ServiceOperation.HiddenColumnNames = New List(Of String) From {"State"}
+        Module_other.HiddenColumnNames = New List(Of String)
+        Assert.Equal({"State"}, Module_ServiceOperation.HiddenColumnNames)
+        Assert.Empty(Module_other.HiddenColumnNames)
+        Module_ServiceOperation.HiddenColumnNames = New List(Of String)
+        Module_other.HiddenColumnNames = New List(Of String) From {"Name"}
+        Assert.Empty(Module_ServiceOperation.HiddenColumnNames)
+        Assert.Equal({"Name"}, Module_other.HiddenColumnNames)
     End Sub
 
 End Class
